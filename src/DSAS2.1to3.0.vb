@@ -117,6 +117,38 @@ Partial Public Class DSAS21_30
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Asks for a shapefile, starting in the folder last chosen. On OK it sets the folder, the file
+    ''' name and txtSelected; Cancel changes nothing.
+    ''' </summary>
+    Private Sub browseShapes()
+        Dim pDialog As New OpenFileDialog
+        pDialog.Title = "Select Input Shapefile"
+        pDialog.Filter = "Shapefiles (*.shp)|*.shp"
+        pDialog.InitialDirectory = m_sStartShapefileBrowseLoc
+        If pDialog.ShowDialog(Me) = DialogResult.OK Then
+            m_strPathName = System.IO.Path.GetDirectoryName(pDialog.FileName)
+            m_strDataName = System.IO.Path.GetFileName(pDialog.FileName)
+            m_sStartShapefileBrowseLoc = m_strPathName
+            txtSelected.Text = pDialog.FileName
+        End If
+        pDialog.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Asks for a personal geodatabase. On OK it sets m_AccessName and txtGDB; Cancel changes nothing.
+    ''' </summary>
+    Private Sub browseGeoDatabase()
+        Dim pDialog As New OpenFileDialog
+        pDialog.Title = "Select Output Geodatabase"
+        pDialog.Filter = "Personal Geodatabases (*.mdb)|*.mdb"
+        If pDialog.ShowDialog(Me) = DialogResult.OK Then
+            m_AccessName = pDialog.FileName
+            txtGDB.Text = pDialog.FileName
+        End If
+        pDialog.Dispose()
+    End Sub
+
     Private Sub btnConvert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnConvert.Click
 
         Try
