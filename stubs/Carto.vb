@@ -33,7 +33,7 @@ Namespace ESRI.ArcGIS.Carto
         Inherits Table
 
         Public Sub New()
-            MyBase.New(Nothing, New System.Data.DataTable)
+            MyBase.New(Nothing, New DataTable)
         End Sub
     End Class
 

@@ -1,7 +1,6 @@
 ' Stands in for ArcGIS's ArcObjects (ESRI.ArcGIS.DataSourcesFile): a folder of shapefiles, read with
 ' NetTopologySuite.IO.Esri.Shapefile. A shapefile's fields are FID (the record number from 0), Shape,
 ' then the columns of its .dbf.
-Imports System.IO
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports NetTopologySuite.IO.Esri
@@ -39,7 +38,7 @@ Namespace ESRI.ArcGIS.DataSourcesFile
             Return MyBase.OpenFeatureClass(name)
         End Function
 
-        Private Shared Function Read(ByVal shpPath As String, ByVal name As String) As Data.DataTable
+        Private Shared Function Read(ByVal shpPath As String, ByVal name As String) As DataTable
             Using reader As Shapefiles.Readers.ShapefileReader = Shapefile.OpenRead(shpPath)
                 Dim fields As New Fields
                 fields.AddField(New Field With {.Name = "FID", .Type = esriFieldType.esriFieldTypeOID})
@@ -48,7 +47,7 @@ Namespace ESRI.ArcGIS.DataSourcesFile
                 For Each dbfField As DbfField In reader.Fields
                     fields.AddField(New Field With {.Name = dbfField.Name, .Type = TypeOfField(dbfField), .Length = dbfField.Length})
                 Next
-                Dim table As Data.DataTable = NewTable(name, fields, "Shape")
+                Dim table As DataTable = NewTable(name, fields, "Shape")
                 While reader.Read()
                     Dim values As New List(Of Object) From {table.Rows.Count, reader.Geometry.AsText()}
                     values.AddRange(reader.Fields.Select(Function(dbfField) If(dbfField.Value, DBNull.Value)))

@@ -1,7 +1,5 @@
 ' Stands in for ArcGIS's ArcObjects (ESRI.ArcGIS.DataSourcesGDB): a personal geodatabase. An Access
 ' .mdb can't be written here, so the chosen file holds the geodatabase as a DataSet saved by WriteXml.
-Imports System.Data
-Imports System.IO
 Imports ESRI.ArcGIS.Geodatabase
 
 Namespace ESRI.ArcGIS.DataSourcesGDB

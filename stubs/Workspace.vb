@@ -2,7 +2,6 @@
 ' DataTables of one System.Data.DataSet, a column per field: OBJECTID numbered from 1, the shape as
 ' well-known text, string lengths kept, and the field types, shape field and spatial reference as
 ' extended properties, so that DataSet.WriteXml saves all of it with its schema.
-Imports System.Data
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Geometry
 
