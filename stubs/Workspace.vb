@@ -102,7 +102,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Sub
 
         ' An operation's edits are the changes since it started: AbortEditOperation rejects them.
-        Public Sub StartEditOperation() Implements IWorkspaceEdit.StartEditOperation, IWorkspaceEdit.StopEditOperation
+        Public Sub AcceptEdits() Implements IWorkspaceEdit.StartEditOperation, IWorkspaceEdit.StopEditOperation
             Data.AcceptChanges()
         End Sub
 
@@ -176,7 +176,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Property
 
         Public Function CanDelete() As Boolean Implements IDataset.CanDelete
-            Return Data.DataSet Is m_workspace.Data
+            Return m_workspace IsNot Nothing AndAlso m_workspace.WorkspaceFactory.WorkspaceType = esriWorkspaceType.esriLocalDatabaseWorkspace
         End Function
 
         Public Sub Delete() Implements IDataset.Delete
