@@ -56,18 +56,18 @@ Public Class FormTests
             Assert.Equal(100, form.prgRun.Value)
         End Using
 
-        Dim saved As New DataSet
-        saved.ReadXml(gdbPath)
+        Dim saved As DataSet = ReadGeodatabase(gdbPath)
         Dim transects As DataTable = saved.Tables("Transects")
         Assert.Equal(Projection, transects.Columns("SHAPE").ExtendedProperties("SpatialReference"))
         Assert.Equal(30, transects.Columns("ProcTime").MaxLength)
         Assert.Equal(3, transects.Rows.Count)
+        Assert.Equal(3, saved.Tables("Transects_Intersect").Rows.Count)
+        Assert.Equal(3, saved.Tables("Transects_Distance").Rows.Count)
         For i As Integer = 0 To 2
             Dim row As DataRow = transects.Rows(i)
             Assert.True(Lines(i).EqualsTopologically(New WKTReader().Read(CStr(row("SHAPE")))))
             Assert.Equal(i, row("TransOrder"))
             For Each table As String In {"Transects_Intersect", "Transects_Distance"}
-                Assert.Equal(3, saved.Tables(table).Rows.Count)
                 Assert.Equal(row("OBJECTID"), saved.Tables(table).Rows(i)("TransectId"))
             Next
         Next

@@ -17,12 +17,6 @@ Public Class GeodbasesTests
         Return gdb
     End Function
 
-    Private Shared Function IntersectRows(ByVal gdbPath As String) As Integer
-        Dim saved As New DataSet
-        saved.ReadXml(gdbPath)
-        Return saved.Tables("T_Intersect").Rows.Count
-    End Function
-
     <Fact>
     Public Sub CreateWorkspaceTableReplacesAnExistingTableAndItsRows()
         Dim gdbPath As String = Path.Combine(NewFolder(), "out.mdb")
@@ -33,10 +27,10 @@ Public Class GeodbasesTests
             gdb.StartTransaction()
             gdb.GeodbTable.CreateRow().Store()
             gdb.StopTransaction()
-            Assert.Equal(1, IntersectRows(gdbPath))
+            Assert.Equal(1, ReadGeodatabase(gdbPath).Tables("T_Intersect").Rows.Count)
 
             Assert.True(gdb.CreateWorkspaceTable("T_Intersect", form.SetFieldNames("Intersect"), Member(form, "AddFields", "Intersect")))
-            Assert.Equal(0, IntersectRows(gdbPath))
+            Assert.Equal(0, ReadGeodatabase(gdbPath).Tables("T_Intersect").Rows.Count)
         End Using
     End Sub
 

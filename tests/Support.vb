@@ -29,6 +29,13 @@ Module Support
         Return folder
     End Function
 
+    ''' <summary>The geodatabase file as the stand-in saved it.</summary>
+    Public Function ReadGeodatabase(ByVal gdbPath As String) As DataSet
+        Dim saved As New DataSet
+        saved.ReadXml(gdbPath)
+        Return saved
+    End Function
+
     Public ReadOnly Lines() As LineString = {
         New LineString({New Coordinate(0, 0), New Coordinate(10.5, 20.25)}),
         New LineString({New Coordinate(5, 5), New Coordinate(6, 7), New Coordinate(8.125, 9)}),
