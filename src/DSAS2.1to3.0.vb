@@ -53,6 +53,7 @@ Partial Public Class DSAS21_30
             If (m_ShapeFClass Is Nothing) Then
                 'can't open shapefile, exit
                 MsgBox("Cannot Open Input Shapefile.", MsgBoxStyle.Exclamation, "Invalid Input Shapefile")
+                btnConvert.Enabled = ChkRun()
                 Exit Sub
             End If
         Catch ex As System.Runtime.InteropServices.COMException
@@ -71,6 +72,8 @@ Partial Public Class DSAS21_30
         Dim pWorkspace As IWorkspace
         Dim pWorkspaceFact As IWorkspaceFactory
 
+        ' A shapefile that fails to open leaves no class from an earlier choice behind.
+        m_ShapeFClass = Nothing
         Try
             pWorkspaceFact = New ShapefileWorkspaceFactory
             pWorkspace = pWorkspaceFact.OpenFromFile(m_strPathName, 0)
@@ -267,8 +270,7 @@ Partial Public Class DSAS21_30
                 ' The first feature was already fetched for the checks above, so the loop starts
                 ' with it rather than calling NextFeature again.
                 While Not (pInputFeat Is Nothing)
-                    ' Counted before the insert, so after a caught error the total includes the
-                    ' feature that was being written.
+                    ' Counted before the insert.
                     pStatInt = pStatInt + 1
                     ' Takes the first field of the input row. It becomes both the second and the
                     ' twenty-second value of the output row.
@@ -293,13 +295,16 @@ Partial Public Class DSAS21_30
                 tmpGdbOut.StopTransaction()
             Catch Comex As System.Runtime.InteropServices.COMException
                 tmpGdbOut.StopTransaction()
+                MsgBox(Comex.Message, MsgBoxStyle.Information, Comex.TargetSite.Name)
+                Exit Sub
             Catch ex As System.Exception
                 tmpGdbOut.StopTransaction()
                 MsgBox(ex.Message, MsgBoxStyle.Information, ex.TargetSite.Name)
+                Exit Sub
             Finally
             End Try
-            ' Shown whether the loop finished or an error was caught. The count is features read,
-            ' not features confirmed written.
+            ' Shown when the loop finished or Exit Try left it; after a caught error the label
+            ' stays unchanged.
             Me.lblInput.Text = "Transaction complete. " & CStr(pStatInt) & " features converted."
             tmpGdbOut = Nothing
             pCurFeat = Nothing
@@ -562,6 +567,8 @@ Partial Public Class DSAS21_30
 
         If (pReg Is Nothing) Then
             bFound = False
+        Else
+            pReg.Close()
         End If
         Return bFound
     End Function

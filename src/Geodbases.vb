@@ -203,6 +203,7 @@ Public Class Geodbases
             MsgBox("Shape field not found!", MsgBoxStyle.Information)
             Return False
         End If
+        CType(m_flds.Field(m_flds.FindField(shapeName)).GeometryDef, IGeometryDefEdit).GeometryType = geomType
         ' Create the specified feature class according to the information
         ' in the feature class description object.
         m_featCls = featuretableworkspace.CreateFeatureClass(featureClassName, m_flds, clsUid, pCLSEXT, featType, shapeName, configKeyword)
@@ -349,7 +350,7 @@ Public Class Geodbases
         Dim fieldIndices(fcFieldNames.Count) As Integer
         Dim fieldTypes(fcFieldNames.Count) As esriFieldType
         Dim fld As Integer = 0
-        Const fieldCount As Integer = 20
+        Dim fieldCount As Integer = fcFieldNames.Count - 1
 
         ' Use a hash table to determine what fields are present
         ' Note that hash table requires a key and object. Here

@@ -51,6 +51,22 @@ Public Class GeodbasesTests
     End Sub
 
     <Fact>
+    Public Sub InsertFeatureWritesAsManyFieldsAsItIsGiven()
+        Dim folder As String = NewFolder()
+        WriteLines(folder)
+        Using form As New DSAS21_30.DSAS21_30
+            Dim gdb As Geodbases = NewGeodatabase(form, Path.Combine(folder, "out.mdb"))
+            Dim shapes As IFeatureWorkspace = New ShapefileWorkspaceFactory().OpenFromFile(folder, 0)
+            Dim values As New Hashtable
+            values.Add(shapes.OpenFeatureClass("lines").Search(Nothing, False).NextFeature.Shape, New ArrayList From {7, "now"})
+            gdb.InsertFeature(Nothing, New ArrayList From {"TransOrder", "ProcTime"}, Nothing, values)
+            Dim stored As IFeature = gdb.GeodbFeatureClass.Search(Nothing, False).NextFeature
+            Assert.Equal(7, stored.Value(stored.Fields.FindField("TransOrder")))
+            Assert.Equal("now", stored.Value(stored.Fields.FindField("ProcTime")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AbortTransactionTakesBackTheFeatureOfTheCurrentOperation()
         Using form As New DSAS21_30.DSAS21_30
             Dim gdb As Geodbases = NewGeodatabase(form, Path.Combine(NewFolder(), "out.mdb"))
