@@ -191,8 +191,8 @@ Partial Public Class DSAS21_30
         ' With no geodatabase chosen the run does nothing and shows no message.
         If Not (m_AccessName = "") Then
             Dim pDistTable As ITable
-            Dim pArrayOfFieldInfo1, pArrayOfFieldInfo2, pArrayOfFieldInfo3 As ArrayList
-            Dim pTableRowCursor As ITable
+            Dim pDistanceFieldNames, pIntersectFieldNames As ArrayList
+            Dim pIntersectTable As ITable
             Dim pFeatureCursor As IFeatureCursor
             Dim pInputFeat, pCurFeat As ESRI.ArcGIS.Geodatabase.IFeature
             Dim pCurline As IPolyline
@@ -202,14 +202,14 @@ Partial Public Class DSAS21_30
             Dim pFldsTran As ArrayList
             Dim pGeomDef As IGeometryDef
             Dim pFactoryObj As IWorkspaceFactory
-            Dim bFrontFlag As Boolean
+            Dim bCreated As Boolean
             Dim intOID, intBaseID, intFrontID As Integer
             Dim pStatInt As Long
             Dim tmpGdbOut As Geodbases
             Dim pClassID As ESRI.ArcGIS.esriSystem.UID = New ESRI.ArcGIS.esriSystem.UIDClass
             Dim pEXT As ESRI.ArcGIS.esriSystem.UID = New ESRI.ArcGIS.esriSystem.UIDClass
             Dim GeomType As ESRI.ArcGIS.Geometry.esriGeometryType
-            Dim pFields3 As ArrayList
+            Dim pFieldProperties As ArrayList
 
             pClassID.Value = "esriGeoDatabase.Feature"
             pEXT = Nothing
@@ -238,21 +238,21 @@ Partial Public Class DSAS21_30
                 'define geometry properties
                 pGeomDef = tmpGdbOut.CreateGeometryDef(ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline, 1, 10, 2, False, False, pSpRef)
                 pFldsTran = SetTransectFieldNames()
-                pFields3 = AddTransectFields(pGeomDef)
-                pArrayOfFieldInfo2 = SetFieldNames("Intersect")
+                pFieldProperties = AddTransectFields(pGeomDef)
+                pIntersectFieldNames = SetFieldNames("Intersect")
                 tmpGdbOut.OpenAccessWorkspace(Me.m_AccessName)
-                bFrontFlag = tmpGdbOut.CreateWorkspaceFeatureClass(txtOutputName.Text, pFldsTran, pFields3, ESRI.ArcGIS.Geodatabase.esriFeatureType.esriFTSimple, GeomType, Nothing, "")
+                bCreated = tmpGdbOut.CreateWorkspaceFeatureClass(txtOutputName.Text, pFldsTran, pFieldProperties, ESRI.ArcGIS.Geodatabase.esriFeatureType.esriFTSimple, GeomType, Nothing, "")
                 ' Exit Sub from inside the Try leaves the status label unchanged.
-                If Not bFrontFlag Then Exit Sub
-                pFields3 = AddFields("Intersect")
-                bFrontFlag = tmpGdbOut.CreateWorkspaceTable(txtOutputName.Text & "_Intersect", pArrayOfFieldInfo2, pFields3, Nothing, "")
-                If Not bFrontFlag Then Exit Sub
-                pTableRowCursor = tmpGdbOut.GeodbTable
-                pArrayOfFieldInfo1 = SetFieldNames("Distance")
-                pFields3 = AddFields("Distance")
+                If Not bCreated Then Exit Sub
+                pFieldProperties = AddFields("Intersect")
+                bCreated = tmpGdbOut.CreateWorkspaceTable(txtOutputName.Text & "_Intersect", pIntersectFieldNames, pFieldProperties, Nothing, "")
+                If Not bCreated Then Exit Sub
+                pIntersectTable = tmpGdbOut.GeodbTable
+                pDistanceFieldNames = SetFieldNames("Distance")
+                pFieldProperties = AddFields("Distance")
                 ' Exit Try here and below, unlike the Exit Sub calls above, still reaches the
                 ' status line, which then reports 0 features converted.
-                If Not tmpGdbOut.CreateWorkspaceTable(txtOutputName.Text & "_Distance", pArrayOfFieldInfo1, pFields3, Nothing, "") Then Exit Try
+                If Not tmpGdbOut.CreateWorkspaceTable(txtOutputName.Text & "_Distance", pDistanceFieldNames, pFieldProperties, Nothing, "") Then Exit Try
                 pDistTable = tmpGdbOut.DistanceTable
                 If (pDistTable Is Nothing) Then
                     MsgBox("Distance Table not found!")
@@ -262,9 +262,9 @@ Partial Public Class DSAS21_30
                 ' Catch branches stop it so it is not left open.
                 tmpGdbOut.StartTransaction()
                 'create buffer array and reset variable
-                Dim transHash2 As Hashtable
+                Dim transHash As Hashtable
                 Dim baseID_array As ArrayList
-                transHash2 = New Hashtable
+                transHash = New Hashtable
                 baseID_array = New ArrayList
 
                 ' The first feature was already fetched for the checks above, so the loop starts
@@ -277,13 +277,13 @@ Partial Public Class DSAS21_30
                     intBaseID = pInputFeat.Value(0)
                     'create line object from input polyline
                     pCurline = pInputFeat.Shape
-                    ' Fills transHash2 with one entry keyed by this polyline. The table is cleared
+                    ' Fills transHash with one entry keyed by this polyline. The table is cleared
                     ' after each insert, so Hashtable.Add never meets a key already present.
-                    SetTransectFieldValues(pCurline, transHash2, intBaseID)
+                    SetTransectFieldValues(pCurline, transHash, intBaseID)
 
                     'save record
-                    tmpGdbOut.InsertFeature(Nothing, pFldsTran, pArrayOfFieldInfo2, transHash2)
-                    transHash2.Clear()
+                    tmpGdbOut.InsertFeature(Nothing, pFldsTran, pIntersectFieldNames, transHash)
+                    transHash.Clear()
                     baseID_array.Clear()
                     pInputFeat = pFeatureCursor.NextFeature
                     ' Percent of features read so far, with FeatureCount queried again on every
@@ -316,10 +316,10 @@ Partial Public Class DSAS21_30
             GeomType = Nothing
             pGeomDef = Nothing
             pFldsTran = Nothing
-            pFields3 = Nothing
-            pArrayOfFieldInfo2 = Nothing
-            pArrayOfFieldInfo1 = Nothing
-            pTableRowCursor = Nothing
+            pFieldProperties = Nothing
+            pIntersectFieldNames = Nothing
+            pDistanceFieldNames = Nothing
+            pIntersectTable = Nothing
             pDistTable = Nothing
             pInputFeat = Nothing
             pFeatureCursor = Nothing

@@ -262,25 +262,25 @@ Public Class Geodbases
         Dim fld As IField
         Dim pEdit As IFieldsEdit
         Dim fldName As String
-        Dim tmpr1 As System.Collections.IEnumerator = nameCollection.GetEnumerator
-        Dim tmpr2 As System.Collections.IEnumerator = propCollection.GetEnumerator
+        Dim nameEnumerator As System.Collections.IEnumerator = nameCollection.GetEnumerator
+        Dim propEnumerator As System.Collections.IEnumerator = propCollection.GetEnumerator
         ' m_flds is replaced on every call, so the last create call decides which field set the
         ' class holds.
         m_flds = New Fields
         pEdit = m_flds
         Dim fldProp As ArrayList
-        tmpr2.MoveNext()
-        fldProp = tmpr2.Current
+        propEnumerator.MoveNext()
+        fldProp = propEnumerator.Current
         pEdit.AddField(CreateField("OBJECTID", fldProp.Item(0), fldProp.Item(1), fldProp.Item(2), fldProp.Item(3), fldProp.Item(4), fldProp.Item(5)))
         If isFeatureClass = True Then
-            tmpr2.MoveNext()
-            fldProp = tmpr2.Current
+            propEnumerator.MoveNext()
+            fldProp = propEnumerator.Current
             pEdit.AddField(CreateField("SHAPE", fldProp.Item(0), fldProp.Item(1), fldProp.Item(2), fldProp.Item(3), fldProp.Item(4), fldProp.Item(5)))
         End If
-        Do While tmpr1.MoveNext
-            fldName = CType(tmpr1.Current, String)
-            tmpr2.MoveNext()
-            fldProp = tmpr2.Current
+        Do While nameEnumerator.MoveNext
+            fldName = CType(nameEnumerator.Current, String)
+            propEnumerator.MoveNext()
+            fldProp = propEnumerator.Current
             pEdit.AddField(CreateField(fldName, fldProp.Item(0), fldProp.Item(1), fldProp.Item(2), fldProp.Item(3), CInt(fldProp.Item(4)), fldProp.Item(5)))
         Loop
 
@@ -350,7 +350,7 @@ Public Class Geodbases
         Dim fieldIndices(fcFieldNames.Count) As Integer
         Dim fieldTypes(fcFieldNames.Count) As esriFieldType
         Dim fld As Integer = 0
-        Dim fieldCount As Integer = fcFieldNames.Count - 1
+        Dim lastFieldIndex As Integer = fcFieldNames.Count - 1
 
         ' Use a hash table to determine what fields are present
         ' Note that hash table requires a key and object. Here
@@ -359,7 +359,7 @@ Public Class Geodbases
 
         Dim myHashTable As New Hashtable
         Dim tabValueList As New ArrayList
-        Dim isFirstTime As Boolean = False
+        Dim fieldIndicesFound As Boolean = False
         Dim inShape As IGeometry
         Dim i As Integer
         Dim newFeature As IFeature
@@ -369,20 +369,20 @@ Public Class Geodbases
         Dim hashEnumerator As System.Collections.IDictionaryEnumerator = fcFieldValues.GetEnumerator
         Do While hashEnumerator.MoveNext()
             newFeature = inFeatureClass.CreateFeature
-            If Not isFirstTime Then
+            If Not fieldIndicesFound Then
                 ' Field indices and types are looked up once, on the first feature, and reused for
                 ' every later feature of the same class.
-                For fld = 0 To fieldCount
+                For fld = 0 To lastFieldIndex
                     ' determine the difference between the field types
                     fieldIndices(fld) = newFeature.Fields.FindField(fcFieldNames(fld))
                     fieldTypes(fld) = newFeature.Fields.Field(fieldIndices(fld)).Type
                 Next fld
-                isFirstTime = True
+                fieldIndicesFound = True
             End If
 
             newFeature.Shape = hashEnumerator.Key
             tabValueList = hashEnumerator.Value
-            For fld = 0 To fieldCount
+            For fld = 0 To lastFieldIndex
                 Select Case fieldTypes(fld)
                     Case esriFieldType.esriFieldTypeDouble
                         newFeature.Value(fieldIndices(fld)) = CDbl(tabValueList(fld))
