@@ -290,7 +290,7 @@ Partial Public Class DSAS21_30
                     ' pass. For 3 of 8 features this is 37.5, which the Integer Value property
                     ' rounds to 38. The count cannot be zero here because a first feature was
                     ' already found.
-                    prgRun.Value = (CType(pStatInt, Double) / CType(m_ShapeFClass.FeatureCount(Nothing), Double)) * 100
+                    prgRun.Value = (pStatInt / m_ShapeFClass.FeatureCount(Nothing)) * 100
                 End While
                 tmpGdbOut.StopTransaction()
             Catch Comex As System.Runtime.InteropServices.COMException
@@ -313,7 +313,6 @@ Partial Public Class DSAS21_30
             pFeatureWorkspace = Nothing
             GeomType = Nothing
             pClassID = Nothing
-            GeomType = Nothing
             pGeomDef = Nothing
             pFldsTran = Nothing
             pFieldProperties = Nothing

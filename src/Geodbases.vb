@@ -189,9 +189,6 @@ Public Class Geodbases
                 Exit Function
         End Select
         CreateFields(nameCollection, propCollection, True)
-        If pCLSEXT Is Nothing Then
-            pCLSEXT = Nothing
-        End If
         nFields = m_flds.FieldCount
         ' If several geometry fields exist, the last one found becomes the shape field.
         For i = 0 To nFields - 1
@@ -281,7 +278,7 @@ Public Class Geodbases
             fldName = CType(nameEnumerator.Current, String)
             propEnumerator.MoveNext()
             fldProp = propEnumerator.Current
-            pEdit.AddField(CreateField(fldName, fldProp.Item(0), fldProp.Item(1), fldProp.Item(2), fldProp.Item(3), CInt(fldProp.Item(4)), fldProp.Item(5)))
+            pEdit.AddField(CreateField(fldName, fldProp.Item(0), fldProp.Item(1), fldProp.Item(2), fldProp.Item(3), fldProp.Item(4), fldProp.Item(5)))
         Loop
 
     End Sub
@@ -413,7 +410,7 @@ Public Class Geodbases
             If (Not newFeature Is Nothing) Then
                 newFeature = Nothing
             End If
-            If m_infoSwitch.TraceInfo = True Then writeLine("Object id : " & CType(m_objectId, String))
+            If m_infoSwitch.TraceInfo = True Then writeLine("Object id : " & m_objectId)
 
         Loop
 
