@@ -2,7 +2,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports NetTopologySuite.IO
 
-''' <summary>The jobs of the window, through its own handlers.</summary>
+''' <summary>What the window does, through its own handlers.</summary>
 Public Class FormTests
 
     <Fact>

@@ -7,7 +7,7 @@ Imports NetTopologySuite.IO.Esri
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Reaches the form's private members as its own handlers do, and writes the data a job reads.
+''' Reaches the form's private members as its own handlers do, and writes the data a test reads.
 ''' </summary>
 Module Support
     Public Const Projection As String = "PROJCS[""NAD_1983_UTM_Zone_18N""]"
